@@ -239,7 +239,7 @@ Public Class lorsadexConfigMetadate
         strValue = strValue.Replace("&", "&amp;")
         strValue = strValue.Replace("'", "&apos;")
         strValue = strValue.Replace("<", "&lt;")
-        strValue = strValue.Replace(">", "")
+        strValue = strValue.Replace(">", "&gt;")
 
         Return strValue
     End Function

@@ -8,6 +8,9 @@ Public Class lorsadexMetadata
     Private crtHeight As Long
     Private crtRow As Long = 1
     Private crtCateg As String = ""
+    Private mvarDictionarCapitolParametri As String
+    Private mvarDictionarParametri As String
+    Private mvarNomParametri As String
 
 
     Public Property DictionarCapitolParametri() As String
