@@ -34,4 +34,6 @@ INSERT INTO Departamente VALUES (1, 'Contabilitate'), (2, 'Vanzari'), (3, 'Jurid
 INSERT INTO DM_TipDetaliu (IdTipDetaliu, IdCategorie, IdTipCamp, DenumireCamp, NoDecimalDigits, SQLSource) VALUES
 	(1, 1, 1, 'Descriere', 0, ''),
 	(2, 2, 3, 'Departament', 0, 'SELECT Id, Denumire FROM Departamente'),
-	(3, 2, 5, 'Culoare', 0, 'SELECT Id, Denumire FROM Culori');
+	(3, 2, 5, 'Culoare', 0, 'SELECT Id, Denumire FROM Culori'),
+	(4, 1, 2, 'Pagini', 0, ''),
+	(5, 1, 4, 'Data document', 0, '');
