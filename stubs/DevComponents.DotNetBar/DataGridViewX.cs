@@ -53,6 +53,9 @@ namespace DevComponents.DotNetBar.Controls
 
         public override void InitializeEditingControl(int rowIndex, object initialFormattedValue, DataGridViewCellStyle dataGridViewCellStyle)
         {
+            // Binding the editor would otherwise create the form's BindingContext, and Mono's grid
+            // answers that by ending the edit and dropping its current cell.
+            DataGridView.EditingControl.BindingContext = new BindingContext();
             base.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle);
             ComboBox editor = DataGridView.EditingControl as ComboBox;
             if (editor != null && DataSource != null)
