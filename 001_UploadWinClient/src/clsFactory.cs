@@ -42,7 +42,7 @@ namespace UploadWinClient
 				
 				// The file name depends on both FormName and the list's Name, so two lists on one
 				// form need different names to keep separate files.
-				_xmlFileName = _xmlFileName + "\\" + FormName + "_" + lst.Name + ".xml";
+				_xmlFileName = Path.Combine(_xmlFileName, FormName + "_" + lst.Name + ".xml");
 				_XML_Doc.Save(_xmlFileName);
 			} catch (Exception) {
 			}
@@ -66,7 +66,7 @@ namespace UploadWinClient
 					Directory.CreateDirectory(_xmlFileName);
 				}
 				
-				_xmlFileName = _xmlFileName + "\\" + FormName + "_" + lst.Name + ".xml";
+				_xmlFileName = Path.Combine(_xmlFileName, FormName + "_" + lst.Name + ".xml");
 				_xmlDoc.Load(_xmlFileName);
 				if ((_xmlDoc != null)) {
 					XmlElement _root = _xmlDoc.DocumentElement;
