@@ -150,7 +150,8 @@ namespace UploadWinClient
                 return;
             foreach (string path in dlg.FileNames)
             {
-                clsFisier fisier = new clsFisier(Guid.NewGuid().ToString(), "", path, 1, 0, false, "");
+                string guid = Guid.NewGuid().ToString();
+                clsFisier fisier = new clsFisier(guid, guid, path, 1, 0, false, "");
                 taskPanel1.AddOperation(new TaskPanelOperation(fisier, Path.GetFileName(path), ProgressBarStyle.Continuous, DirectionStatus.Upload, lorsadexFTR));
             }
         }
@@ -165,7 +166,8 @@ namespace UploadWinClient
             folders.ShowDialog();
             if (!folders.CancelForm)
             {
-                clsFisier fisier = new clsFisier(guid, guid, Path.Combine(folders.SelectedPath, clsFisier.CleanFileName(name)), 0, 0, false, "");
+                // Each transfer has its own GUIDFile, which keys its item; GUIDFileBase is the service's file.
+                clsFisier fisier = new clsFisier(Guid.NewGuid().ToString(), guid, Path.Combine(folders.SelectedPath, clsFisier.CleanFileName(name)), 0, 0, false, "");
                 taskPanel1.AddOperation(new TaskPanelOperation(fisier, name, ProgressBarStyle.Continuous, DirectionStatus.Download, lorsadexFTR));
             }
             folders.Dispose();

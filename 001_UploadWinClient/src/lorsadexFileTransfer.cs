@@ -54,90 +54,87 @@ namespace UploadWinClient
         public long GetOffset(TaskPanelOperation op)
         {
             if (op.Direction == DirectionStatus.Upload)
-                return WebService.GetFileSize(op.Fisier.GUIDFile);
+                return WebService.GetFileSize(op.Fisier.GUIDFileBase);
             return File.Exists(op.Fisier.FilePath) ? new FileInfo(op.Fisier.FilePath).Length : 0;
         }
 
         public void UploadFile(object state)
         {
-            clsFisier fisier = (clsFisier)state;
-            FileTransferBase ft = new FileTransferBase();
-            ft.Guid = fisier.GUIDFile;
-            Exception error = null;
-            try
-            {
-                TaskPanel.StartOperation(ft.Guid);
-                using (FileStream fs = new FileStream(fisier.FilePath, FileMode.Open, FileAccess.Read, FileShare.Read))
-                {
-                    long offset = fisier.Offset;
-                    fs.Position = offset;
-                    int chunk = LocalSettings.Chunk_Size * 1024;
-                    while (!ft.CancelTransfer && offset < fs.Length)
-                    {
-                        byte[] buffer = new byte[Math.Min(chunk, fs.Length - offset)];
-                        fs.Read(buffer, 0, buffer.Length);
-                        Stopwatch sw = Stopwatch.StartNew();
-                        Retry400(() => { WebService.UploadChunk(fisier.GUIDFile, fisier.IdParent, Path.GetFileName(fisier.FilePath), offset, buffer); return 0; });
-                        offset += buffer.Length;
-                        chunk = NextChunk(chunk, buffer.Length, sw);
-                        TaskPanel.ProgressChanged(ft, (int)(offset * 100 / fs.Length), "Upload " + offset + " / " + fs.Length + " bytes");
-                    }
-                }
-            }
-            catch (Exception ex)
-            {
-                error = ex;
-            }
-            End(ft.Guid, error);
+            Run((clsFisier)state, Upload);
         }
 
         public void DownloadFile(object state)
         {
-            clsFisier fisier = (clsFisier)state;
+            Run((clsFisier)state, Download);
+        }
+
+        private void Run(clsFisier fisier, Action<clsFisier, FileTransferBase> transfer)
+        {
             FileTransferBase ft = new FileTransferBase();
             ft.Guid = fisier.GUIDFile;
             Exception error = null;
             try
             {
                 TaskPanel.StartOperation(ft.Guid);
-                long size = WebService.GetFileSize(fisier.GUIDFile);
-                using (FileStream fs = new FileStream(fisier.FilePath, FileMode.OpenOrCreate, FileAccess.Write))
-                {
-                    long offset = fisier.Offset;
-                    fs.Position = offset;
-                    int chunk = LocalSettings.Chunk_Size * 1024;
-                    while (!ft.CancelTransfer && offset < size)
-                    {
-                        Stopwatch sw = Stopwatch.StartNew();
-                        byte[] buffer = Retry400(() => WebService.DownloadChunk(fisier.GUIDFile, offset, chunk));
-                        fs.Write(buffer, 0, buffer.Length);
-                        offset += buffer.Length;
-                        chunk = NextChunk(chunk, buffer.Length, sw);
-                        TaskPanel.ProgressChanged(ft, (int)(offset * 100 / size), "Download " + offset + " / " + size + " bytes");
-                    }
-                }
-                if (!ft.CancelTransfer)
-                {
-                    if (LocalSettings.Verify_File_Download && !String.Equals(MD5Hex(fisier.FilePath), WebService.GetFileHash(fisier.GUIDFile), StringComparison.OrdinalIgnoreCase))
-                        throw new Exception("Fisierul descarcat difera de cel de pe server (MD5)!");
-                    if (LocalSettings.After_download_file == "Open file")
-                        Process.Start(fisier.FilePath);
-                    if (LocalSettings.Show_Workspace_Folder)
-                        Process.Start(Path.GetDirectoryName(Path.GetFullPath(fisier.FilePath)));
-                }
+                transfer(fisier, ft);
             }
             catch (Exception ex)
             {
                 error = ex;
             }
-            End(ft.Guid, error);
+            TaskPanel.EndOperation(ft.Guid, error);
+            if (OperationEnded != null)
+                OperationEnded(this, new TaskPanelOperationEndedEventArgs(ft.Guid, error));
         }
 
-        private void End(string guid, Exception error)
+        private void Upload(clsFisier fisier, FileTransferBase ft)
         {
-            TaskPanel.EndOperation(guid, error);
-            if (OperationEnded != null)
-                OperationEnded(this, new TaskPanelOperationEndedEventArgs(guid, error));
+            using (FileStream fs = new FileStream(fisier.FilePath, FileMode.Open, FileAccess.Read, FileShare.Read))
+            {
+                long offset = fisier.Offset;
+                fs.Position = offset;
+                int chunk = LocalSettings.Chunk_Size * 1024;
+                // At least one chunk goes, so that an empty file is sent too.
+                do
+                {
+                    byte[] buffer = new byte[Math.Min(chunk, fs.Length - offset)];
+                    fs.Read(buffer, 0, buffer.Length);
+                    Stopwatch sw = Stopwatch.StartNew();
+                    Retry400(() => { WebService.UploadChunk(fisier.GUIDFileBase, fisier.IdParent, Path.GetFileName(fisier.FilePath), offset, buffer); return 0; });
+                    offset += buffer.Length;
+                    chunk = NextChunk(chunk, buffer.Length, sw);
+                    TaskPanel.ProgressChanged(ft, (int)(offset * 100 / Math.Max(1, fs.Length)), "Upload " + offset + " / " + fs.Length + " bytes");
+                }
+                while (!ft.CancelTransfer && offset < fs.Length);
+            }
+        }
+
+        private void Download(clsFisier fisier, FileTransferBase ft)
+        {
+            long size = WebService.GetFileSize(fisier.GUIDFileBase);
+            using (FileStream fs = new FileStream(fisier.FilePath, FileMode.OpenOrCreate, FileAccess.Write))
+            {
+                long offset = fisier.Offset;
+                fs.Position = offset;
+                int chunk = LocalSettings.Chunk_Size * 1024;
+                while (!ft.CancelTransfer && offset < size)
+                {
+                    Stopwatch sw = Stopwatch.StartNew();
+                    byte[] buffer = Retry400(() => WebService.DownloadChunk(fisier.GUIDFileBase, offset, chunk));
+                    fs.Write(buffer, 0, buffer.Length);
+                    offset += buffer.Length;
+                    chunk = NextChunk(chunk, buffer.Length, sw);
+                    TaskPanel.ProgressChanged(ft, (int)(offset * 100 / size), "Download " + offset + " / " + size + " bytes");
+                }
+            }
+            if (ft.CancelTransfer)
+                return;
+            if (LocalSettings.Verify_File_Download && !String.Equals(MD5Hex(fisier.FilePath), WebService.GetFileHash(fisier.GUIDFileBase), StringComparison.OrdinalIgnoreCase))
+                throw new Exception("Fisierul descarcat difera de cel de pe server (MD5)!");
+            if (LocalSettings.After_download_file == "Open file")
+                Process.Start(fisier.FilePath);
+            if (LocalSettings.Show_Workspace_Folder)
+                Process.Start(Path.GetDirectoryName(Path.GetFullPath(fisier.FilePath)));
         }
 
         /// <summary>
