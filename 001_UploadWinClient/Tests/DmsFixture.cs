@@ -86,23 +86,33 @@ namespace UploadWinClient.Tests
 			driver.Dispose();
 		}
 
-		/// <summary>Runs steps on the modal dialog of type T once it is open (call from a step that opens it).</summary>
-		public static void OnDialog<T>(params Action<T>[] steps) where T : Form
+		/// <summary>Acts once on the visible form of type T that matches, when it has been shown for a tick.</summary>
+		public static void When<T>(Func<T, bool> match, Action<T> act) where T : Form
 		{
-			int step = 0;
+			int ticks = 0;
 			Timer driver = new Timer { Interval = 150 };
 			driver.Tick += delegate
 			{
-				CloseMessageBoxes();
-				T dialog = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
-				if (dialog == null)
+				T form = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible && match(f));
+				if (form == null || ++ticks < 2)
 					return;
-				if (step < steps.Length)
-					steps[step++](dialog);
-				else
-					driver.Stop();
+				driver.Dispose();
+				act(form);
 			};
 			driver.Start();
+		}
+
+		public static void When<T>(Action<T> act) where T : Form
+		{
+			When<T>(f => true, act);
+		}
+
+		/// <summary>Puts a file on the service in one chunk, as an upload leaves it; returns its GUIDFile.</summary>
+		public static string Put(MTOM ws, string name, byte[] data)
+		{
+			string guid = Guid.NewGuid().ToString();
+			ws.UploadChunk(guid, 1, name, 0, data);
+			return guid;
 		}
 
 		public static void CloseMessageBoxes()

@@ -37,7 +37,7 @@ namespace UploadWinClient.Tests
 			MethodInfo contentClick = typeof(DataGridView).GetMethod("OnCellContentClick", BindingFlags.NonPublic | BindingFlags.Instance);
 			Action<int, string, string> sql = (row, text, button) =>
 			{
-				StartTests.Once<eldaTo.frmSQLString>(d =>
+				Ui.When<eldaTo.frmSQLString>(d =>
 				{
 					Ui.Field<TextBox>(d, "_txtSQLString").Text += text;
 					Ui.Field<Button>(d, button).PerformClick();
@@ -98,14 +98,14 @@ namespace UploadWinClient.Tests
 		public void MetadataOfAFileIsShownByCategorySavedAndShownAgain()
 		{
 			MTOM ws = dms.Connect();
-			StartTests.Upload(ws, "oferta.docx", 5);
+			Ui.Put(ws, "oferta.docx", new byte[5]);
 			frmMain main = StartTests.Main(ws);
 			string layout = null, offered = null, shown = null;
 			Ui.Run(main,
 				() =>
 				{
 					main.lstFiles.Items.Cast<ListViewItem>().First(i => i.Text == "oferta.docx").Selected = true;
-					StartTests.Once<frmFindFiles>(f =>
+					Ui.When<frmFindFiles>(f =>
 					{
 						Control m = Ui.Field<Control>(f, "lorsadexMetadata1");
 						layout = string.Join(",", m.Controls.Cast<Control>().Where(c => !(c is Label)).OrderBy(c => c.Top)
@@ -127,7 +127,7 @@ namespace UploadWinClient.Tests
 				},
 				() =>
 				{
-					StartTests.Once<frmFindFiles>(f =>
+					Ui.When<frmFindFiles>(f =>
 					{
 						DateTimePicker date = (DateTimePicker)Input(f, "dtpItem5");
 						shown = Input(f, "txtItem1").Text + "|" + ((NumericUpDown)Input(f, "numItem4")).Value + "|" + date.Checked + date.Value.ToString("yyyy-MM-dd")
@@ -148,7 +148,7 @@ namespace UploadWinClient.Tests
 			MTOM ws = dms.Connect();
 			foreach (string[] file in new[] { new[] { "audit.txt", "Raport d'audit" }, new[] { "raport.txt", "Raport" } })
 			{
-				string guid = StartTests.Upload(ws, file[0], 1);
+				string guid = Ui.Put(ws, file[0], new byte[1]);
 				frmFindFiles f = new frmFindFiles(ws, guid);
 				Ui.Run(f, () => Input(f, "txtItem1").Text = file[1]);
 				ws.DMS_SaveMetadate(guid, f.GetXMLParameters().OuterXml); // as frmMain's Metadata command saves
@@ -157,7 +157,7 @@ namespace UploadWinClient.Tests
 			string empty = null, listed = null;
 			Ui.Run(main, () =>
 			{
-				StartTests.Once<frmFindFiles>(f =>
+				Ui.When<frmFindFiles>(f =>
 				{
 					empty = Input(f, "txtItem1").Text;
 					Input(f, "txtItem1").Text = "Raport d'audit";

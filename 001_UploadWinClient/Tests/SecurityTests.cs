@@ -30,7 +30,7 @@ namespace UploadWinClient.Tests
 		// Adds a user or group through frmAddUserGrp, as Add and a pick in its list do.
 		private void Add(frmSecurity sec, string name)
 		{
-			StartTests.Once<frmAddUserGrp>(a =>
+			Ui.When<frmAddUserGrp>(a =>
 			{
 				ListView all = Ui.Field<ListView>(a, "lstUserOrGrp");
 				offered = Entries(all);
@@ -44,7 +44,7 @@ namespace UploadWinClient.Tests
 		public void RightsOfAFileAreAddedSavedAndShownAgain()
 		{
 			MTOM ws = dms.Connect();
-			string guid = StartTests.Upload(ws, "contract.pdf", 10);
+			string guid = Ui.Put(ws, "contract.pdf", new byte[10]);
 			frmSecurity sec = new frmSecurity(ws, guid, 0);
 			ListView entries = Ui.Field<ListView>(sec, "lstUserOrGrp"), rights = Ui.Field<ListView>(sec, "lstDrepturi");
 			string added = null, addedRights = null;

@@ -20,14 +20,6 @@ namespace UploadWinClient.Tests
 			this.dms = dms;
 		}
 
-		/// <summary>Puts a file of the given size on the service, as an upload leaves it; returns its GUIDFile.</summary>
-		public static string Upload(MTOM ws, string name, int size)
-		{
-			string guid = Guid.NewGuid().ToString();
-			ws.UploadChunk(guid, 1, name, 0, new byte[size]);
-			return guid;
-		}
-
 		/// <summary>
 		/// frmMain as the program makes it. Mono gives a test's AppDomain the web configuration system, whose
 		/// appSettings turn empty after the first SOAP call; the client one reads this project's App.config.
@@ -52,24 +44,6 @@ namespace UploadWinClient.Tests
 			closer.Tick += delegate { Ui.CloseMessageBoxes(); };
 			closer.Start();
 			return closer;
-		}
-
-		/// <summary>
-		/// Acts once on the modal dialog of type T when it shows, then stops (Ui.OnDialog keeps ticking
-		/// when its last step closes the dialog, and would close later tests' message boxes).
-		/// </summary>
-		public static void Once<T>(Action<T> act) where T : Form
-		{
-			Timer driver = new Timer { Interval = 100 };
-			driver.Tick += delegate
-			{
-				T dialog = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
-				if (dialog == null)
-					return;
-				driver.Dispose();
-				act(dialog);
-			};
-			driver.Start();
 		}
 
 		/// <summary>Ends a main window made by Main; its transfer scheduler would tick on.</summary>
@@ -107,7 +81,7 @@ namespace UploadWinClient.Tests
 
 			// The next start offers the saved name and choice; closing the login ends the program.
 			string offered = null;
-			Once<frmLogin>(f =>
+			Ui.When<frmLogin>(f =>
 			{
 				offered = Ui.Field<TextBox>(f, "txtUtilizator").Text + "|" + f.optInternet.Checked + "|" + f.optIntranet.Checked;
 				Press(f, "cmdInchide");
@@ -120,9 +94,9 @@ namespace UploadWinClient.Tests
 		public void FileListShowsTheFilesSortsByColumnClicksAndKeepsColumnWidths()
 		{
 			MTOM ws = dms.Connect();
-			string b = Upload(ws, "b.txt", 1);
-			Upload(ws, "a.txt", 3);
-			Upload(ws, "c.txt", 2);
+			string b = Ui.Put(ws, "b.txt", new byte[1]);
+			Ui.Put(ws, "a.txt", new byte[3]);
+			Ui.Put(ws, "c.txt", new byte[2]);
 			frmMain main = Main(ws);
 			ListView lst = main.lstFiles;
 			MethodInfo click = typeof(ListView).GetMethod("OnColumnClick", BindingFlags.NonPublic | BindingFlags.Instance);

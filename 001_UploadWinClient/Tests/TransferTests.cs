@@ -94,29 +94,10 @@ namespace UploadWinClient.Tests
 			return seen;
 		}
 
-		/// <summary>
-		/// Acts once, from a timer, on the first shown form that matches (a modal dialog opened next); waits a
-		/// tick more for the form to fill itself.
-		/// </summary>
-		private static void When(Func<Form, bool> match, Action<Form> act)
-		{
-			int ticks = 0;
-			Timer t = new Timer { Interval = 150 };
-			t.Tick += delegate
-			{
-				Form f = Application.OpenForms.Cast<Form>().FirstOrDefault(x => x.Visible && match(x));
-				if (f == null || ++ticks < 2)
-					return;
-				t.Dispose();
-				act(f);
-			};
-			t.Start();
-		}
-
 		/// <summary>Upload... with the file picked in Mono's open file dialog.</summary>
 		private static TaskPanelItem Upload(frmMain m, string path)
 		{
-			When(f => f.GetType().Name == "DialogForm", dlg =>
+			Ui.When<Form>(f => f.GetType().Name == "DialogForm", dlg =>
 			{
 				FileDialog fd = Ui.Field<FileDialog>(dlg, "owner");
 				((ComboBox)typeof(FileDialog).GetField("fileNameComboBox", Private).GetValue(fd)).Text = path;
@@ -124,14 +105,6 @@ namespace UploadWinClient.Tests
 			});
 			Ui.Invoke(m, "cmdUpload_Click");
 			return m.taskPanel1.List.Last();
-		}
-
-		/// <summary>Puts a file on the service in one chunk; returns its GUIDFile.</summary>
-		private string Put(string name, byte[] data)
-		{
-			string guid = Guid.NewGuid().ToString();
-			ws.UploadChunk(guid, 1, name, 0, data);
-			return guid;
 		}
 
 		private static IEnumerable<TreeNode> Nodes(TreeNodeCollection c)
@@ -145,7 +118,7 @@ namespace UploadWinClient.Tests
 			Wait(() => m.lstFiles.Items.Cast<ListViewItem>().Any(i => (string)i.Tag == guid));
 			foreach (ListViewItem i in m.lstFiles.Items)
 				i.Selected = (string)i.Tag == guid;
-			When(f => f is frmLocalFolders, d =>
+			Ui.When<Form>(f => f is frmLocalFolders, d =>
 			{
 				TreeView tv = Ui.Field<TreeView>(d, "tvwMain");
 				tree = tv.Nodes[0].Tag + "|" + string.Join(",", Nodes(tv.Nodes).Select(n => n.FullPath));
@@ -210,7 +183,7 @@ namespace UploadWinClient.Tests
 		public void PauseStopsAnUploadOrDownloadStartGoesOnFromTheOffsetReachedCancelEndsIt()
 		{
 			const int size = 1024 * 1024;
-			string file = NewFile("mare.bin", size), listed = Put("copie.bin", File.ReadAllBytes(file));
+			string file = NewFile("mare.bin", size), listed = Ui.Put(ws, "copie.bin", File.ReadAllBytes(file));
 			frmMain m = Main();
 			TaskPanelItem up = Upload(m, file);
 			string guid = up.op.Fisier.GUIDFile;
@@ -225,7 +198,7 @@ namespace UploadWinClient.Tests
 			TaskPanelItem cancelled = Upload(m, file);
 			string cguid = cancelled.op.Fisier.GUIDFile;
 			Wait(() => ws.GetFileSize(cguid) > 0);
-			When(f => f.GetType().Name == "MessageBoxForm", box => Ui.Invoke(box, "YesClick"));
+			Ui.When<Form>(f => f.GetType().Name == "MessageBoxForm", box => Ui.Invoke(box, "YesClick"));
 			Ui.Invoke(cancelled, "cmdTask_Click");
 			Assert.Equal(TaskStatus.Cancelled, cancelled.op.Status);
 			Wait(() => ended == 5);
@@ -241,7 +214,7 @@ namespace UploadWinClient.Tests
 		{
 			byte[] data = new byte[200 * 1024];
 			new Random(1).NextBytes(data);
-			string guid = Put("contract.pdf", data);
+			string guid = Ui.Put(ws, "contract.pdf", data);
 			Directory.CreateDirectory(Path.Combine(workspace, "Proiecte", "2024"));
 			frmMain m = Main();
 			m.LocalSettings.Verify_File_Download = true;
@@ -271,7 +244,7 @@ namespace UploadWinClient.Tests
 		{
 			frmMain m = Main();
 			object edited = null;
-			When(f => f is frmLocalSettings, f =>
+			Ui.When<Form>(f => f is frmLocalSettings, f =>
 			{
 				PropertyGrid grid = Ui.Field<PropertyGrid>(f, "advPropertyGrid1");
 				edited = grid.SelectedObject;
