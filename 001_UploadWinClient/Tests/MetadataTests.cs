@@ -143,32 +143,43 @@ namespace UploadWinClient.Tests
 		}
 
 		[Fact]
-		public void FindListsOnlyTheFilesWhoseMetadataMatch()
+		public void FindFiltersOnTheFilledFieldsOnly()
 		{
 			MTOM ws = dms.Connect();
-			foreach (string[] file in new[] { new[] { "audit.txt", "Raport d'audit" }, new[] { "raport.txt", "Raport" } })
+			string a = Ui.Put(ws, "anual.txt", new byte[1]), b = Ui.Put(ws, "obrien.txt", new byte[1]);
+			foreach (string guid in new[] { a, b })
 			{
-				string guid = Ui.Put(ws, file[0], new byte[1]);
 				frmFindFiles f = new frmFindFiles(ws, guid);
-				Ui.Run(f, () => Input(f, "txtItem1").Text = file[1]);
+				Ui.Run(f, () =>
+				{
+					Input(f, "txtItem1").Text = guid == a ? "Raport anual" : "O'Brien";
+					if (guid == a)
+					{
+						((NumericUpDown)Input(f, "numItem4")).Value = 12;
+						((ListView)Input(f, "ListView1")).Items[1].Selected = true;
+					}
+				});
 				ws.DMS_SaveMetadate(guid, f.GetXMLParameters().OuterXml); // as frmMain's Metadata command saves
 			}
 			frmMain main = StartTests.Main(ws);
-			string empty = null, listed = null;
-			Ui.Run(main, () =>
+			Func<string> listed = () => string.Join(",", main.lstFiles.Items.Cast<ListViewItem>().Select(i => i.Text).OrderBy(n => n));
+			string all = null;
+			System.Collections.Generic.List<string> found = new System.Collections.Generic.List<string>();
+			Action<string, int> find = (text, pages) =>
 			{
 				Ui.When<frmFindFiles>(f =>
 				{
-					empty = Input(f, "txtItem1").Text;
-					Input(f, "txtItem1").Text = "Raport d'audit";
+					Input(f, "txtItem1").Text = text;
+					((NumericUpDown)Input(f, "numItem4")).Value = pages;
 					StartTests.Press(f, "cmdFind");
 				});
 				Ui.Invoke(main, "cmdFind_Click");
-				listed = string.Join(",", main.lstFiles.Items.Cast<ListViewItem>().Select(i => i.Text));
-			});
+				found.Add(listed());
+			};
+			Ui.Run(main, () => all = listed(), () => find("Raport anual", 0), () => find("", 12), () => find("O'Brien", 0), () => find("", 0));
 			StartTests.End(main);
-			Assert.Equal("", empty);
-			Assert.Equal("audit.txt", listed);
+			Assert.Subset(new System.Collections.Generic.HashSet<string>(all.Split(',')), new System.Collections.Generic.HashSet<string> { "anual.txt", "obrien.txt" });
+			Assert.Equal(new[] { "anual.txt", "anual.txt", "obrien.txt", all }, found);
 		}
 	}
 }

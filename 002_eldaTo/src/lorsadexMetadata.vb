@@ -438,12 +438,12 @@ Public Class lorsadexMetadata
                         Case 2
                             Dim num As DevComponents.Editors.IntegerInput
                             num = p.CTRL
-                            p.Valoare = num.Value
+                            p.Valoare = IIf(num.Value = 0, "", num.Value)
                             p.ValoareData = #1/1/1900#
                         Case 3
                             Dim tb As DevComponents.DotNetBar.Controls.ListViewEx
                             tb = p.CTRL
-                            p.Valoare = 0
+                            p.Valoare = ""
                             p.ValoareData = #1/1/1900#
                             If tb.SelectedItems.Count > 0 Then
                                 If tb.SelectedItems(0) Is Nothing = False Then
@@ -456,7 +456,7 @@ Public Class lorsadexMetadata
                             Dim tb As DevComponents.Editors.DateTimeAdv.DateTimeInput
                             tb = p.CTRL
                             If tb.IsEmpty = True Then
-                                p.Valoare = "01/01/1900"
+                                p.Valoare = ""
                                 p.ValoareData = #1/1/1900#
                             Else
                                 p.Valoare = Format(tb.Value, "dd\/MM\/yyyy")
@@ -465,7 +465,7 @@ Public Class lorsadexMetadata
                         Case 5
                             Dim tb As DevComponents.DotNetBar.Controls.ComboBoxEx
                             tb = p.CTRL
-                            p.Valoare = 0
+                            p.Valoare = ""
                             p.ValoareData = #1/1/1900#
                             If tb.SelectedItem Is Nothing = False Then
                                 p.Valoare = tb.SelectedValue
