@@ -16,7 +16,7 @@ namespace UploadWinClient.Tests
 			this.dms = dms;
 		}
 
-		private static string Names(DataGridView g)
+		internal static string Names(DataGridView g)
 		{
 			return string.Join(",", g.Rows.Cast<DataGridViewRow>().Select(r => r.Cells["txtDenumire"].Value + ":" + r.Tag));
 		}
@@ -180,6 +180,38 @@ namespace UploadWinClient.Tests
 			StartTests.End(main);
 			Assert.Subset(new System.Collections.Generic.HashSet<string>(all.Split(',')), new System.Collections.Generic.HashSet<string> { "anual.txt", "obrien.txt" });
 			Assert.Equal(new[] { "anual.txt", "anual.txt", "obrien.txt", all }, found);
+		}
+	}
+
+	/// <summary>Deletes a seeded field, so it has a service of its own.</summary>
+	public class MetadataConfigDeleteTests : IClassFixture<DmsFixture>
+	{
+		private readonly DmsFixture dms;
+
+		public MetadataConfigDeleteTests(DmsFixture dms)
+		{
+			this.dms = dms;
+		}
+
+		[Fact]
+		public void ConfigSendsTheDeletedRowsOnSave()
+		{
+			MTOM ws = dms.Connect();
+			frmMetadataConfig form = new frmMetadataConfig(ws);
+			Control config = Ui.Field<Control>(form, "lorsadexConfigMetadate1");
+			DataGridView g = Ui.Field<DataGridView>(config, "_grdMetadate");
+			string saved = null;
+			using (StartTests.MessageCloser())
+				Ui.Run(form, () =>
+				{
+					g.CurrentCell = g.Rows[2].Cells[0];
+					g.Rows[2].Selected = true;
+					typeof(DataGridView).GetMethod("OnKeyDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(g, new object[] { new KeyEventArgs(Keys.Delete) });
+					Ui.Invoke(config, "cmdSave_Click");
+					saved = MetadataTests.Names(g);
+				});
+			Assert.Equal(new[] { "Salvare completa!" }, Ui.Messages);
+			Assert.Equal("Descriere:1,Departament:2,Pagini:4,Data document:5,:", saved);
 		}
 	}
 }

@@ -21,6 +21,7 @@ Public Class lorsadexConfigMetadate
     Public Sub InitMetadate(ByVal ws As MTOM_Library.MtomWebService.MTOM)
         Try
             WebService = ws
+            colDelRows = New Collection
             Dim WsRes As DataSet = WebService.DMS_GetNomMetadate()
 
             ' coloana ID
@@ -220,6 +221,9 @@ Public Class lorsadexConfigMetadate
             End If
         Next
 
+        For Each id As Long In colDelRows
+            sxml &= "<Sterge><IdTipDetaliu>" & id.ToString & "</IdTipDetaliu></Sterge>"
+        Next
         sxml &= "</xform>"
         ' Only a true result reloads the grid; otherwise the edited marks stay so a later save
         ' sends the same rows again.

@@ -1,6 +1,8 @@
 // Stand-in for the commercial control suite's types used by this project: the data grid and its column types.
 using System.Collections;
+using System.Collections.Generic;
 using System.ComponentModel;
+using System.Linq;
 using System.Windows.Forms;
 using DevComponents.Editors;
 
@@ -8,6 +10,27 @@ namespace DevComponents.DotNetBar.Controls
 {
     public class DataGridViewX : DataGridView
     {
+        /// <summary>
+        /// Mono's grid removes the selected rows on the Delete key without raising UserDeletingRow and
+        /// UserDeletedRow; here they are raised around each removal, as on Windows.
+        /// </summary>
+        protected override bool ProcessDataGridViewKey(KeyEventArgs e)
+        {
+            if (e.KeyData != Keys.Delete || !AllowUserToDeleteRows)
+                return base.ProcessDataGridViewKey(e);
+            // Mono's SelectedRows can keep rows that are no longer in the grid: only the grid's own rows count.
+            List<DataGridViewRow> selected = Rows.Cast<DataGridViewRow>().Where(r => r.Selected && !r.IsNewRow).ToList();
+            foreach (DataGridViewRow row in selected)
+            {
+                DataGridViewRowCancelEventArgs deleting = new DataGridViewRowCancelEventArgs(row);
+                OnUserDeletingRow(deleting);
+                if (deleting.Cancel)
+                    continue;
+                Rows.Remove(row);
+                OnUserDeletedRow(new DataGridViewRowEventArgs(row));
+            }
+            return selected.Count > 0;
+        }
     }
 
     public class DataGridViewButtonXCell : DataGridViewButtonCell

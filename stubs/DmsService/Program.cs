@@ -143,6 +143,12 @@ static class Dms
 				? "INSERT INTO DM_TipDetaliu (IdCategorie, IdTipCamp, DenumireCamp, NoDecimalDigits, SQLSource) VALUES (@p0, @p1, @p2, @p3, @p4)"
 				: "UPDATE DM_TipDetaliu SET IdCategorie = @p0, IdTipCamp = @p1, DenumireCamp = @p2, NoDecimalDigits = @p3, SQLSource = @p4 WHERE IdTipDetaliu = @p5", v);
 		}
+		foreach (var d in XElement.Parse(xml).Elements("Sterge"))
+		{
+			int id = int.Parse((string)d.Element("IdTipDetaliu"), Inv);
+			Exec("DELETE FROM DM_Metadate WHERE IdTipDetaliu = @p0", id);
+			Exec("DELETE FROM DM_TipDetaliu WHERE IdTipDetaliu = @p0", id);
+		}
 		return true;
 	}
 
