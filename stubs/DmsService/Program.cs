@@ -134,7 +134,8 @@ static class Dms
 
 	static bool UpdateNom(string xml)
 	{
-		foreach (var f in XElement.Parse(xml).Elements("Fisier"))
+		var form = XElement.Parse(xml);
+		foreach (var f in form.Elements("Fisier"))
 		{
 			string V(string n) => (string)f.Element(n) ?? "";
 			object[] v = { int.Parse(V("IdCategorie"), Inv), int.Parse(V("IdTipCamp"), Inv), V("DenumireCamp"),
@@ -143,7 +144,7 @@ static class Dms
 				? "INSERT INTO DM_TipDetaliu (IdCategorie, IdTipCamp, DenumireCamp, NoDecimalDigits, SQLSource) VALUES (@p0, @p1, @p2, @p3, @p4)"
 				: "UPDATE DM_TipDetaliu SET IdCategorie = @p0, IdTipCamp = @p1, DenumireCamp = @p2, NoDecimalDigits = @p3, SQLSource = @p4 WHERE IdTipDetaliu = @p5", v);
 		}
-		foreach (var d in XElement.Parse(xml).Elements("Sterge"))
+		foreach (var d in form.Elements("Sterge"))
 		{
 			int id = int.Parse((string)d.Element("IdTipDetaliu"), Inv);
 			Exec("DELETE FROM DM_Metadate WHERE IdTipDetaliu = @p0", id);
