@@ -94,14 +94,20 @@ namespace UploadWinClient.Tests
 			return seen;
 		}
 
-		/// <summary>Upload... with the file picked in Mono's open file dialog.</summary>
+		/// <summary>
+		/// Upload... with the file picked in Mono's open file dialog: its folder typed and opened first, since the
+		/// dialog refuses a file while the folder it remembers from an earlier run no longer exists.
+		/// </summary>
 		private static TaskPanelItem Upload(frmMain m, string path)
 		{
 			Ui.When<Form>(f => f.GetType().Name == "DialogForm", dlg =>
 			{
 				FileDialog fd = Ui.Field<FileDialog>(dlg, "owner");
-				((ComboBox)typeof(FileDialog).GetField("fileNameComboBox", Private).GetValue(fd)).Text = path;
-				typeof(FileDialog).GetMethod("OnClickOpenSaveButton", Private).Invoke(fd, new object[] { null, EventArgs.Empty });
+				foreach (string typed in new[] { Path.GetDirectoryName(path), path })
+				{
+					((ComboBox)typeof(FileDialog).GetField("fileNameComboBox", Private).GetValue(fd)).Text = typed;
+					typeof(FileDialog).GetMethod("OnClickOpenSaveButton", Private).Invoke(fd, new object[] { null, EventArgs.Empty });
+				}
 			});
 			Ui.Invoke(m, "cmdUpload_Click");
 			return m.taskPanel1.List.Last();
