@@ -28,14 +28,21 @@ namespace UploadWinClient.Tests
 				Root = Path.GetDirectoryName(Root.TrimEnd(Path.DirectorySeparatorChar));
 			string dll = Directory.GetFiles(Path.Combine(Root, "stubs", "DmsService", "bin"), "DmsService.dll", SearchOption.AllDirectories)
 				.OrderByDescending(File.GetLastWriteTimeUtc).First();
-			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
-			probe.Start();
-			int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-			probe.Stop();
+			int port = FreePort();
 			server = Process.Start(new ProcessStartInfo("dotnet", "\"" + dll + "\" --port " + port + " --data \"" + data + "\"") { UseShellExecute = false, RedirectStandardOutput = true });
 			server.StandardOutput.ReadLine(); // the stand-in says when it listens
 			Url = "http://127.0.0.1:" + port + "/DMS.asmx";
 			Environment.CurrentDirectory = Path.Combine(Root, "stubs", "host");
+		}
+
+		/// <summary>A local port that nothing listened on a moment ago.</summary>
+		public static int FreePort()
+		{
+			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
+			probe.Start();
+			int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+			probe.Stop();
+			return port;
 		}
 
 		/// <summary>A client signed in as the given user, as frmLogin leaves it.</summary>

@@ -41,7 +41,7 @@ namespace UploadWinClient.Tests
 		}
 
 		[Fact]
-		public void RightsOfAFileAreAddedSavedAndShownAgain()
+		public void RightsOfAFileAreAddedSavedAndShownAgainAndServiceErrorsAreShown()
 		{
 			MTOM ws = dms.Connect();
 			string guid = Ui.Put(ws, "contract.pdf", new byte[10]);
@@ -66,12 +66,26 @@ namespace UploadWinClient.Tests
 			sec = new frmSecurity(ws, guid, 0);
 			entries = Ui.Field<ListView>(sec, "lstUserOrGrp");
 			rights = Ui.Field<ListView>(sec, "lstDrepturi");
-			string user = null, group = null;
-			Ui.Run(sec,
-				() => { entries.Items[1].Selected = true; user = Checked(rights); },
-				() => { entries.Items[0].Selected = true; group = Checked(rights); });
+			string user = null, group = null, failed = null;
+			bool openAfterFailedSave = false;
+			using (StartTests.MessageCloser())
+				Ui.Run(sec,
+					() => { entries.Items[0].Selected = true; group = Checked(rights); },
+					() => { entries.Items[1].Selected = true; user = Checked(rights); },
+					() =>
+					{
+						// The service gone: the group's rights do not load, and the user's are no longer shown for it.
+						ws.Url = "http://127.0.0.1:" + DmsFixture.FreePort() + "/DMS.asmx";
+						entries.Items[0].Selected = true;
+						failed = rights.Items.Count + "|" + Checked(rights);
+						StartTests.Press(sec, "cmdSalvare");
+						openAfterFailedSave = sec.Visible;
+					});
 			Assert.Equal("1,3", user);
 			Assert.Equal("", group);
+			Assert.Equal("0|", failed);
+			Assert.True(openAfterFailedSave);
+			Assert.Equal(2, Ui.Messages.Count);
 		}
 	}
 }

@@ -91,7 +91,10 @@ namespace UploadWinClient
 				DrawingControl.SuspendDrawing(this);
 				TaskPanelItem TP = Controls["pnl" + Guid.Replace("-", "")] as TaskPanelItem;
 				if (TP == null)
+				{
+					DrawingControl.ResumeDrawing(this);
 					return;
+				}
 				TP.op.Status = TaskStatus.Running;
 				TP.progressBar1.Visible = true;
 				DrawingControl.ResumeDrawing(this);
@@ -232,7 +235,10 @@ namespace UploadWinClient
 				DrawingControl.SuspendDrawing(this);
 				TaskPanelItem TP = Controls["pnl" + Guid.Replace("-", "")] as TaskPanelItem;
 				if (TP == null)
+				{
+					DrawingControl.ResumeDrawing(this);
 					return;
+				}
 				TP.op.Status = xStatus;
 				TP.progressBar1.Visible = true;
 				TP.lblStatus.Text = xMessege;

@@ -131,15 +131,15 @@ namespace UploadWinClient
 
         private void frmFindFiles_Load(System.Object sender, System.EventArgs e)
         {
-            // If fetching or loading metadata throws, the exception is dropped and the form still
-            // opens.
+            // If fetching or loading metadata throws, the error is shown and the form still opens.
             try
             {
                 DataSet x = WebService.GetDMSMetadate(mvarGUIDFile);
                 lorsadexMetadata1.InitMe(x);
             }
-            catch(Exception)
+            catch(Exception ex)
             { 
+                MessageBox.Show(ex.Message, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
         public System.Xml.XmlDocument GetXMLParameters()

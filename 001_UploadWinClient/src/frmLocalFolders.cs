@@ -50,7 +50,12 @@ namespace UploadWinClient
             {
                 TreeNode nd = new TreeNode(di.Name);
                 nd.Tag = di.FullName;
-                this.PopulateTree(di.FullName, nd);
+                // A subfolder the user may not read is listed without its subfolders.
+                try
+                {
+                    this.PopulateTree(di.FullName, nd);
+                }
+                catch (UnauthorizedAccessException) { }
                 node.Nodes.Add(nd);
             }
             // ExpandAll runs on each recursive call, after every node's children are added, which

@@ -88,8 +88,7 @@ namespace UploadWinClient
     }
 
     /// <summary>
-    /// PropertyChanged is raised with display-style names such as "Auto set chunk size", not the
-    /// property names, so a handler matching on property names finds no match.
+    /// PropertyChanged is raised with the name of the property that changed.
     /// </summary>
     public class clsLocalSettings : INotifyPropertyChanged
     {
@@ -106,7 +105,7 @@ namespace UploadWinClient
             set
             {
                 _After_download_file = value;
-                OnPropertyChanged(new PropertyChangedEventArgs("After download file"));
+                OnPropertyChanged(new PropertyChangedEventArgs("After_download_file"));
             }
         }
 
@@ -118,7 +117,7 @@ namespace UploadWinClient
             set
             {
                 _ShowWorkspaceFolder = value;
-                OnPropertyChanged(new PropertyChangedEventArgs("Show Workspace Folder"));
+                OnPropertyChanged(new PropertyChangedEventArgs("Show_Workspace_Folder"));
             }
         }
 
@@ -130,7 +129,7 @@ namespace UploadWinClient
             set
             {
                 _Verify_File_Download = value;
-                OnPropertyChanged(new PropertyChangedEventArgs("Verify File Download"));
+                OnPropertyChanged(new PropertyChangedEventArgs("Verify_File_Download"));
             }
         }
 
@@ -142,7 +141,7 @@ namespace UploadWinClient
             set
             {
                 _ChunkSizeAutoSet = value;
-                OnPropertyChanged(new PropertyChangedEventArgs("Auto set chunk size"));
+                OnPropertyChanged(new PropertyChangedEventArgs("Chunk_Size_Auto_Set"));
             }
         }
 
@@ -157,7 +156,7 @@ namespace UploadWinClient
             set
             {
                 _HTTP_bad_request_400_timeout = value;
-                OnPropertyChanged(new PropertyChangedEventArgs("HTTP bad request 400 timeout"));
+                OnPropertyChanged(new PropertyChangedEventArgs("HTTP_bad_request_400_timeout"));
             }
         }
 
@@ -173,7 +172,7 @@ namespace UploadWinClient
             set
             {
                 _Chunk_Size = value;
-                OnPropertyChanged(new PropertyChangedEventArgs("Chunk Size"));
+                OnPropertyChanged(new PropertyChangedEventArgs("Chunk_Size"));
             }
         }
 
@@ -185,7 +184,7 @@ namespace UploadWinClient
             set
             {
                 _Max_Threads = value;
-                OnPropertyChanged(new PropertyChangedEventArgs("Max threads"));
+                OnPropertyChanged(new PropertyChangedEventArgs("Max_Threads"));
             }
         }
 
@@ -200,7 +199,7 @@ namespace UploadWinClient
             set
             {
                 _Workspace_Folder = value;
-                OnPropertyChanged(new PropertyChangedEventArgs("Local workspace folder"));
+                OnPropertyChanged(new PropertyChangedEventArgs("Workspace_Folder"));
             }
         }
 

@@ -64,14 +64,18 @@ namespace UploadWinClient
 
                     //Apelez WebService                
                     clsFactory objFactory = new clsFactory();
-                    // All failures, including a null Tag or a service error, are swallowed by the
-                    // empty catch, leaving the permission list as it was.
+                    // On any failure, including a null Tag or a service error, the permission list
+                    // is emptied and the error shown, so no other entry's rights stay checked.
                     DataSet dsx = WebService.GetDMS_Drepturi_For_FileFolder(mvarGUIDFile, mvarIdFolder, IdUser, IdGrup);
                     objFactory.FILL_LISTVIEW_FROM_DataSet(dsx, 0, 2, lstDrepturi, "IdDrept", "", "Selectat", mvarAdaugaColoane, this.Name, 0);
                     dsx.Dispose();
                 }
             }
-            catch (Exception) { }
+            catch (Exception ex)
+            {
+                lstDrepturi.Items.Clear();
+                MessageBox.Show(ex.Message, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
         }
 
         private void frmSecurity_Load(object sender, EventArgs e)
@@ -110,7 +114,10 @@ namespace UploadWinClient
                     this.lstUserOrGrp_SelectedIndexChanged(lstUserOrGrp, mevent);
                 }
             }
-            catch (Exception) { }
+            catch (Exception ex)
+            {
+                MessageBox.Show(ex.Message, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
         }
 
         private void cmdAdd_Click(object sender, EventArgs e)
@@ -157,10 +164,13 @@ namespace UploadWinClient
                     WebService.ADD_UserGrpRights_To_FileFolder(IdGrup, IdUser, mvarGUIDFile, mvarIdFolder, mvarDataTrimisa);
 
                     // Close is reached only when the save call returns without an exception, so a
-                    // failed save keeps the dialog open.
+                    // failed save shows its error and keeps the dialog open.
                     this.Close();
                 }
-                catch (Exception) { }
+                catch (Exception ex)
+                {
+                    MessageBox.Show(ex.Message, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                }
             }
         }
 

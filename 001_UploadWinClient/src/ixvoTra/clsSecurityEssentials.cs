@@ -59,9 +59,10 @@ namespace ixvoTra
                     // An empty path shows a prompt and returns false without starting the scanner.
                     if (mvarFilePath != "")
                     {
+                        System.Diagnostics.Process proc = null;
                         try
                         {
-                            System.Diagnostics.Process proc = new System.Diagnostics.Process();
+                            proc = new System.Diagnostics.Process();
 
                             proc.EnableRaisingEvents = false;
                             proc.StartInfo.UseShellExecute = false;
@@ -82,6 +83,7 @@ namespace ixvoTra
                             {
                                 if (this.Cancel)
                                 {
+                                    proc.Kill();
                                     proc.Close();
                                     return false;
                                 }
@@ -126,6 +128,11 @@ namespace ixvoTra
                             MessageBoxEx.Show(ex.Message);
 
                             return false;
+                        }
+                        finally
+                        {
+                            if (proc != null)
+                                proc.Dispose();
                         }
                     }
                     else
