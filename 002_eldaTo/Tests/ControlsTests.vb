@@ -54,6 +54,29 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
+    Public Sub ConfigSaysWhyItCouldNotLoad()
+        Dim sonda As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        sonda.Start()
+        Dim url As String = "http://127.0.0.1:" & CType(sonda.LocalEndpoint, Net.IPEndPoint).Port & "/DMS.asmx"
+        sonda.Stop()
+        Dim mesaje As New Collections.Generic.List(Of String)
+        Using f As New Form, t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each m As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                       mesaje.Add(m.Text)
+                                       m.Close()
+                                   Next
+                               End Sub
+            Dim c As New lorsadexConfigMetadate
+            f.Controls.Add(c)
+            f.Show()
+            t.Start()
+            c.InitMetadate(New MTOM_Library.MtomWebService.MTOM With {.Url = url})
+        End Using
+        Assert.Equal({"Metadate"}, mesaje)
+    End Sub
+
+    <Fact>
     Public Sub SqlStringKeepsTextOnlyOnOK()
         For Each buton As String In {"OK", "Cancel"}
             Using f As New frmSQLString

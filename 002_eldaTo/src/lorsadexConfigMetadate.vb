@@ -101,8 +101,9 @@ Public Class lorsadexConfigMetadate
                 Me.grdMetadate.Rows(i).Tag = Convert.ToInt32(dr("IdTipDetaliu").ToString)
             Next
             isInLoad = False
-        Catch
-
+        Catch ex As Exception
+            isInLoad = False
+            MsgBox(ex.Message, vbExclamation, "Metadate")
         End Try
     End Sub
 

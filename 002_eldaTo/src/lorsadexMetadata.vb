@@ -54,6 +54,11 @@ Public Class lorsadexMetadata
         Dim r As DataRow, t As DataTable
 
         c = New Collection
+        crtRow = 1
+        crtCateg = ""
+        Do While Me.Controls.Count > 0
+            Me.Controls(0).Dispose()
+        Loop
         Me.Controls.Clear()
         Me.Controls.Clear()
 
