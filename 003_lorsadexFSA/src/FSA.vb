@@ -92,6 +92,7 @@ Public Class FSA
             ' Blocks the UI thread with no timeout; the client must finish writing its rows before
             ' FSAResults queries them.
             myProcess.WaitForExit()
+            myProcess.Dispose()
             FSACheck = True
         Catch ex As Exception
             FSACheck = False
@@ -121,11 +122,11 @@ Public Class FSA
                 FSAResults = IIf(IsDBNull(DtrReaderSql("TotalCoduri")), -1, DtrReaderSql("TotalCoduri"))
             Loop
 
-            objConnect.Close()
-
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation)
 
+        Finally
+            objConnect.Close()
         End Try
 
 
@@ -136,8 +137,8 @@ Public Class FSA
     End Sub
 
     Public Sub FILL_LISTVIEW_FROM_DB(ByRef lstView As System.Windows.Forms.ListView, ByVal strString As String, ByVal TagCol As String, Optional ByVal Sub1_Tag As String = "")
-        ' Errors are not reported here; execution continues with the next statement.
-        On Error Resume Next
+        ' An error is shown, the remaining statements are skipped and the connection is closed.
+        On Error GoTo Eroare
         Dim i_Connect As New SqlConnection
         i_Connect.ConnectionString = strConnect
         i_Connect.Open()
@@ -148,6 +149,10 @@ Public Class FSA
         i_DataReader = i_Command.ExecuteReader()
         FillListView(lstView, i_DataReader, TagCol, Sub1_Tag)
 
+        i_Connect.Close()
+        Exit Sub
+Eroare:
+        MsgBox(Err.Description, MsgBoxStyle.Exclamation)
         i_Connect.Close()
     End Sub
 
