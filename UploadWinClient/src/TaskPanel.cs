@@ -42,11 +42,10 @@ namespace UploadWinClient
 		/// </summary>
 		public TaskPanelItem GetTaskPanel(string GUIDFile)
 		{
-			TaskPanelItem T = new TaskPanelItem();
 			for (int i = 0; i < List.Count; i++)
 				if (List[i].op.Fisier.GUIDFile == GUIDFile)
 					return List[i];
-			return T;
+			return new TaskPanelItem();
 		}
 
 		#region Add/Start/End Operation Task
@@ -59,7 +58,7 @@ namespace UploadWinClient
 				TaskPanelItem TPI = new TaskPanelItem(op);
 				// Every added job starts as Waiting, whatever status the caller set.
 				op.Status = TaskStatus.Waiting;
-				TPI.Anchor = ((AnchorStyles)((AnchorStyles.Top | AnchorStyles.Left) | AnchorStyles.Right));
+				TPI.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right;
 				TPI.Location = NextPanelPoint;
 				TPI.Width = Width;
 				Controls.Add(TPI);

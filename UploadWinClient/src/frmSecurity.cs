@@ -110,8 +110,7 @@ namespace UploadWinClient
                     // row's permissions.
                     lstUserOrGrp.Items[0].Selected = true;
                     lstUserOrGrp.Items[0].Focused = true;
-                    EventArgs mevent = new EventArgs();
-                    this.lstUserOrGrp_SelectedIndexChanged(lstUserOrGrp, mevent);
+                    this.lstUserOrGrp_SelectedIndexChanged(lstUserOrGrp, new EventArgs());
                 }
             }
             catch (Exception ex)

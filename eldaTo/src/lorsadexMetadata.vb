@@ -146,7 +146,7 @@ Public Class lorsadexMetadata
         t.Multiline = True
         t.ScrollBars = ScrollBars.Vertical
         t.BorderStyle = BorderStyle.Fixed3D
-        t.Anchor = CType(AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right, AnchorStyles)
+        t.Anchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right
 
         Me.Controls.Add(t)
         Me.ResumeLayout()
@@ -189,7 +189,7 @@ Public Class lorsadexMetadata
         t.Location = New System.Drawing.Point(110, crtHeight + 2)
         t.Name = "Lorsadex_ComboBox1"
         t.Size = New System.Drawing.Size(Me.Width - t.Left, 20)
-        t.Anchor = CType(AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right, AnchorStyles)
+        t.Anchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right
 
         Me.Controls.Add(t)
 
@@ -214,7 +214,7 @@ Public Class lorsadexMetadata
             .Size = New System.Drawing.Size(Me.Width - t.Left, 200)
             .TabIndex = 0
             .UseCompatibleStateImageBehavior = False
-            .Anchor = CType(AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right, AnchorStyles)
+            .Anchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right
             .FullRowSelect = True
             .HideSelection = False
             .View = View.Details

@@ -119,7 +119,7 @@ namespace ixvoTra
                             TimeSpan tsd = tstop.Subtract(tstart);
                             mvarLblRezultat.Text += " Durata scanare : " + tsd.ToString(@"hh\:mm\:ss\.fff");
 
-                            return (proc.ExitCode == 0) ? true : false;
+                            return proc.ExitCode == 0;
                         }
                         catch (Exception ex)
                         {
